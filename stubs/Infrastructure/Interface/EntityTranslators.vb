@@ -77,3 +77,12 @@ Namespace TALMEBEX.Infrastructure.Library.EntityTranslators
     End Class
 
 End Namespace
+
+Namespace TALMEBEX.Infrastructure.Interface
+    ''' <summary>What the signed-in user may do on one screen.</summary>
+    Public Interface IUnitAccess
+        ReadOnly Property CanAdd As Boolean
+        ReadOnly Property CanEdit As Boolean
+        ReadOnly Property CanDelete As Boolean
+    End Interface
+End Namespace
