@@ -346,7 +346,7 @@ Public Class cModelDatsetEntity
 						'a orig container is the one that the preferred container the participant
 						'is actually getting
 						Dim oContainerModel As cProdContainerModel = Nothing
-						If Not containerModel.OPCon_ID.Equals(System.Guid.Empty) Then
+						If containerModel.OPCon_ID.HasValue AndAlso Not containerModel.OPCon_ID.Equals(System.Guid.Empty) Then
 							oContainerModel = GetContainer(containerModel.OPCon_ID)
 						End If
 						' Repeated lines skip every quantity, deletion and auto-split check below.
