@@ -35,7 +35,7 @@ Public Class ModuleController
     End Sub
 
     Private Sub AddServices()
-
+        RegisterEntityTranslators()
     End Sub
 
     Private Sub ExtendMenu()

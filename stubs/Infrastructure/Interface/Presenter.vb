@@ -18,7 +18,7 @@ Namespace TALMEBEX.Infrastructure.Interface
             End Get
             Set(ByVal value As TView)
                 _view = value
-                Dim ctl As Control = TryCast(CObj(value), Control)
+                Dim ctl As System.Windows.Forms.Control = TryCast(CObj(value), System.Windows.Forms.Control)
                 If ctl IsNot Nothing Then AddHandler ctl.Disposed, Sub(sender, e) Dispose()
             End Set
         End Property
@@ -58,7 +58,7 @@ Namespace TALMEBEX.Infrastructure.Interface
 
         ''' <summary>Takes the view out of its workspace and disposes it.</summary>
         Protected Sub CloseView()
-            Dim ctl As Control = TryCast(CObj(_view), Control)
+            Dim ctl As System.Windows.Forms.Control = TryCast(CObj(_view), System.Windows.Forms.Control)
             If ctl Is Nothing Then Return
             If ctl.Parent IsNot Nothing Then ctl.Parent.Controls.Remove(ctl)
             ctl.Dispose()
