@@ -21,6 +21,11 @@ Public Class ShellForm
     Public ReadOnly Messages As New ListBox With {.Dock = DockStyle.Bottom, .Height = 90}
 
     Public Sub New()
+        Me.New(Stubs.SeedData.Load())
+    End Sub
+
+    ''' <summary>A host whose stand-in services and server read the given data (see stubs/SeedData.xml).</summary>
+    Public Sub New(ByVal data As XDocument)
         Text = "Food Management"
         ClientSize = New Size(1100, 720)
         Status.Items.Add(StatusLine)
@@ -33,8 +38,19 @@ Public Class ShellForm
         AddHandler Tree.BeforeSelect, AddressOf OnBeforeSelect
         AddHandler Tree.AfterSelect, Sub(sender, e) RootWorkItem.EventTopics(e.Node.Name).Fire(Me, System.EventArgs.Empty, Nothing, PublicationScope.Global)
 
-        HostServices.Register(RootWorkItem)
-        RootWorkItem.Services.Add(Of ToolStrip)(Tools)
+        With RootWorkItem.Services
+            .Add(Of TALMEBEX.LoginController.Interface.Services.ILoginService)(New TALMEBEX.LoginController.Services.LoginService(data))
+            .Add(Of TALMEBEX.CodeController.Interface.Services.ICodeService)(New TALMEBEX.CodeController.Services.CodeService(data))
+            .Add(Of TALMEBEX.SystemParameterController.Interface.Services.ISystemParameterService)(New TALMEBEX.SystemParameterController.Services.SystemParameterService(data))
+            .Add(Of TALMEBEX.ErrorMessageController.Interface.Services.IErrorMessageService)(New TALMEBEX.ErrorMessageController.Services.ErrorMessageService(data))
+            .Add(Of TALMEBEX.FoodRuleController.Interface.Services.IFoodRuleService)(New TALMEBEX.FoodRuleController.Services.FoodRuleService(data))
+            .Add(Of TALMEBEX.ProfileFallbackController.Interface.Services.IProfileFallbackService)(New TALMEBEX.ProfileFallbackController.Services.ProfileFallbackService(data))
+            .Add(Of TALMEBEX.CacheConfigController.Interface.Services.ICacheConfigService)(New TALMEBEX.CacheConfigController.Services.CacheConfigService())
+            .Add(Of TALMEBEX.SecurityController.Interface.Services.ISecurityService)(New TALMEBEX.SecurityController.Services.SecurityService())
+            .Add(Of TALMEBEX.FoodManagementProxyService.IFoodManagementProxyService)(New TALMEBEX.FoodManagementProxyService.FoodManagementServer(data))
+            .Add(Of TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService)(New TALMEBEX.Infrastructure.Interface.Services.EntityTranslatorService())
+            .Add(Of ToolStrip)(Tools)
+        End With
         RootWorkItem.Workspaces.Add(New Workspace(Workspace), "MainWorkspace")
         RootWorkItem.BuildUp(Me)
         RootWorkItem.BuildNew(Of TALMEBEX.FoodManagement.ModelFoodPackages.ModuleInitializer)().Load()
