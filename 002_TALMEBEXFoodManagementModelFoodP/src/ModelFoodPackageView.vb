@@ -25,6 +25,7 @@ Partial Public Class ModelFoodPackageView
     Private _loading As Boolean = False
     Private _readOnly As Boolean = False
     Private _filterIndex As Integer = 0
+    Private _foodItemMember As String = "FIDc"
     Private ReadOnly _filters() As WICConstants.ModelRxListType = {WICConstants.ModelRxListType.CurrentRx, WICConstants.ModelRxListType.ExpiredRx, WICConstants.ModelRxListType.AllRx}
 
     Public Sub New()
@@ -94,13 +95,8 @@ Partial Public Class ModelFoodPackageView
         If isEBT Then
             lblFoodItem.Text = "Subcategory"
             colFoodItem.HeaderText = "Subcategory"
+            _foodItemMember = "EBTFoodItemName"
         End If
-        cboFoodItem.DisplayMember = If(isEBT, "EBTFoodItemName", "FIDc")
-        cboFoodItem.ValueMember = "ID"
-        cboCategory.DisplayMember = "Name"
-        cboCategory.ValueMember = "ID"
-        cboMonths.DisplayMember = "LongDc"
-        cboMonths.ValueMember = "AssignedCd"
         cboFilter.SelectedIndex = _filterIndex
     End Sub
 
@@ -114,7 +110,7 @@ Partial Public Class ModelFoodPackageView
         ' A package hidden by the filter (for example an expired one asked for by another screen)
         ' is shown by switching to all packages.
         If IndexOfPackage(item) < 0 Then
-            SetFilter(2)
+            SetFilter(2) ' all packages
         End If
         BindData(Math.Max(0, IndexOfPackage(item)))
     End Sub
@@ -126,13 +122,10 @@ Partial Public Class ModelFoodPackageView
 
         _loading = True
         If cboMonths.DataSource Is Nothing Then
-            cboMonths.DataSource = _presenter.ActiveOddEvenCodes
+            SetList(cboMonths, _presenter.ActiveOddEvenCodes, "LongDc", "AssignedCd")
         End If
         If cboPackage.DataSource IsNot packages Then
-            cboPackage.DataSource = Nothing
-            cboPackage.DisplayMember = "Name"
-            cboPackage.ValueMember = "ID"
-            cboPackage.DataSource = packages
+            SetList(cboPackage, packages, "Name", "ID")
         End If
         cboPackage.SelectedIndex = pos
         _presenter.RecPosModelRx = Math.Max(pos, 0)
@@ -149,10 +142,11 @@ Partial Public Class ModelFoodPackageView
         lblmodifiedDate.Text = If(_current Is Nothing, "", _current.AllModifiedDate)
         lblModifiedUser.Text = If(_current Is Nothing, "", _current.AllModifiedUser)
 
+        _loading = False
+
         ' Food lines
         _food = Nothing
-        bsFoods.DataSource = If(_current Is Nothing, New ClientList(Of cModProdContainer), _current.cModProdContainerList)
-        _loading = False
+        ResetFoods(If(_current Is Nothing, New ClientList(Of cModProdContainer), _current.cModProdContainerList))
         ShowFood()
 
         ' Binding a package unlocks the screen again, while security allows edits.
@@ -166,7 +160,7 @@ Partial Public Class ModelFoodPackageView
         grpHeader.Enabled = Not locked AndAlso _current IsNot Nothing
         btnAddLine.Enabled = grpHeader.Enabled
         grpFood.Enabled = Not locked AndAlso _food IsNot Nothing
-        btnRemoveLine.Enabled = grpFood.Enabled
+        btnRemoveLine.Enabled = grpFood.Enabled AndAlso _canDelete
         btnNew.Enabled = _canAdd
         btnVerify.Enabled = _current IsNot Nothing
     End Sub
@@ -196,8 +190,8 @@ Partial Public Class ModelFoodPackageView
     Public Sub PrepareToSave() Implements IModelFoodPackageView.PrepareToSave
         ' Save replaces the dataset, so nothing may stay bound to the old one.
         dgvFoods.EndEdit()
+        ResetFoods(New ClientList(Of cModProdContainer))
         _loading = True
-        bsFoods.DataSource = New ClientList(Of cModProdContainer)
         cboPackage.DataSource = Nothing
         _current = Nothing
         _food = Nothing
@@ -353,7 +347,10 @@ Partial Public Class ModelFoodPackageView
         _presenter.ValidatePkg(_current)
         ' The package list shows the name, which may have changed.
         If cboPackage.DataSource Is Nothing Then Return
+        _loading = True
         CType(BindingContext(cboPackage.DataSource), CurrencyManager).Refresh()
+        cboPackage.SelectedIndex = _presenter.RecPosModelRx
+        _loading = False
     End Sub
 
 #End Region
@@ -392,7 +389,7 @@ Partial Public Class ModelFoodPackageView
             cboMonths.SelectedIndex = -1
             SetText(txtStartFI, "")
         Else
-            cboCategory.DataSource = _presenter.FoodCategoryActiveList
+            SetList(cboCategory, _presenter.FoodCategoryActiveList, "Name", "ID")
             cboCategory.SelectedIndex = -1
             cboCategory.SelectedValue = _food.FC_ID
             LoadFoodItems()
@@ -415,7 +412,7 @@ Partial Public Class ModelFoodPackageView
         If Not items.Exists(Function(c) c.ID = pConID) Then
             items.AddRange(_presenter.Containers.FindAll(Function(c) c.ID = pConID))
         End If
-        cboFoodItem.DataSource = items
+        SetList(cboFoodItem, items, _foodItemMember, "ID")
         cboFoodItem.SelectedIndex = -1
         cboFoodItem.SelectedValue = pConID
     End Sub
@@ -424,6 +421,24 @@ Partial Public Class ModelFoodPackageView
         SetText(txtQty, If(_food Is Nothing, "", _food.DisplayFullQuantity))
         SetText(txtQty2, If(_food Is Nothing, "", _food.DisplayPartial2Quantity))
         SetText(txtQty1, If(_food Is Nothing, "", _food.DisplayPartial1Quantity))
+    End Sub
+
+    ''' <summary>
+    ''' Shows a new list of lines, or the bound list after lines were added or removed. The position
+    ''' goes to the first line before, since Mono's grid reads the old position while it resets (and
+    ''' before a line is removed, since the position must stay inside the list). Mono's grid shows no
+    ''' values when it is bound before its source has a list, so it is bound here.
+    ''' </summary>
+    Private Sub ResetFoods(ByVal lines As ClientList(Of cModProdContainer))
+        _loading = True
+        bsFoods.Position = 0
+        If lines Is Nothing Then
+            bsFoods.ResetBindings(False)
+        Else
+            bsFoods.DataSource = lines
+            dgvFoods.DataSource = bsFoods
+        End If
+        _loading = False
     End Sub
 
     Private Sub RefreshFood()
@@ -495,8 +510,8 @@ Partial Public Class ModelFoodPackageView
     Private Sub btnAddLine_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnAddLine.Click
         If _current Is Nothing OrElse Not CanLeaveFood() Then Return
         _current.cModProdContainerList.Add(_presenter.CreateModelProdContainer(_current.ID))
+        ResetFoods(Nothing)
         _loading = True
-        bsFoods.ResetBindings(False)
         bsFoods.Position = bsFoods.Count - 1
         _loading = False
         ShowFood()
@@ -505,15 +520,14 @@ Partial Public Class ModelFoodPackageView
 
     Private Sub btnRemoveLine_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRemoveLine.Click
         If _food Is Nothing OrElse Not _presenter.VerifyFoodMayBeDeleted(_food) OrElse Not _presenter.ConfirmDeletion(_food.Name) Then Return
+        ResetFoods(Nothing)
         _current.cModProdContainerList.Remove(_food)
         ' A saved line must be deleted on the server; a new one is just dropped.
         If Not _food.isNew Then
             _current.cModProdContainerDeletedList.Add(_food)
         End If
         _presenter.ClearFoodErrors()
-        _loading = True
-        bsFoods.ResetBindings(False)
-        _loading = False
+        ResetFoods(Nothing)
         ShowFood()
     End Sub
 
@@ -528,6 +542,14 @@ Partial Public Class ModelFoodPackageView
 
     Private Shared Sub SetDate(ByVal picker As DateTimePicker, ByVal value As Date)
         picker.Value = If(value < DateTimePicker.MinimumDateTime, DateTimePicker.MinimumDateTime, value)
+    End Sub
+
+    ' Setting a list's DataSource to Nothing clears its members, so they are set with each list.
+    Private Shared Sub SetList(ByVal combo As ComboBox, ByVal list As Object, ByVal display As String, ByVal value As String)
+        combo.DataSource = Nothing
+        combo.DisplayMember = display
+        combo.ValueMember = value
+        combo.DataSource = list
     End Sub
 
     Private Shared Function ToByte(ByVal text As String) As Byte?
