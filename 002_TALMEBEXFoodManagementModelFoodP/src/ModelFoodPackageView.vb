@@ -431,7 +431,9 @@ Partial Public Class ModelFoodPackageView
     ''' </summary>
     Private Sub ResetFoods(ByVal lines As ClientList(Of cModProdContainer))
         _loading = True
-        bsFoods.Position = 0
+        ' Save's RemoveUnchanged may have cut the list under the grid: then no line is left at the
+        ' old position to end an edit on, and moving there throws under Mono.
+        If bsFoods.Position < bsFoods.Count Then bsFoods.Position = 0
         If lines Is Nothing Then
             bsFoods.ResetBindings(False)
         Else

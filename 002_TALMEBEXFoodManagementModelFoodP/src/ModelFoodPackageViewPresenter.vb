@@ -906,6 +906,8 @@ Public Class ModelFoodPackageViewPresenter
     Friend Sub ClearFoodErrors()
         _strErrorMsgFood.Length = 0
         _errorsFood.Clear()
+        ' The removed line's messages leave the messages list too; what still blocks Save stays.
+        RaiseEvent SendMessages(Me, New EventArgs(Of ClientList(Of cErrorMessage))(_errorsPkg))
     End Sub
 
     Public Sub SetModelRxList(ByVal modelRxList As WICConstants.ModelRxListType)
