@@ -370,6 +370,11 @@ Public Class HostJobTests
                        Type(host, "txtName", "")
                        LeaveHeader(host)
                        Assert.Equal("Name is required.", Messages(host))
+                       ' Checking another line keeps the package's message standing.
+                       Dim grid As DataGridView = Find(Of DataGridView)(host, "dgvFoods")
+                       grid.CurrentCell = grid.Rows(1).Cells("colFoodItem")
+                       Pump()
+                       Assert.Equal("Name is required.", Messages(host))
                        Assert.Equal("", Save(host))
                        Assert.Equal({"Information"}, ok.Answered)
                        Assert.Equal("Child Extra Milk", Server(host, ChildExtraMilk).Name)
@@ -378,13 +383,15 @@ Public Class HostJobTests
                        Type(host, "txtName", "Child Milk")
                        LeaveHeader(host)
                        Click(host, "btnAddLine")
-                       Click(host, "btnAddLine")
+                       ' A line saved as soon as it is added is checked first, and blocks the save.
+                       Assert.Equal("", Save(host))
                        Assert.StartsWith("Category is required.", Messages(host))
                        Click(host, "btnRemoveLine")
                        Assert.Equal("", Messages(host))
                        Assert.Equal("Saving Model Packages...|Ready", Save(host))
                        Assert.Equal("Child Milk", Server(host, ChildExtraMilk).Name)
-                       Assert.Single(ok.Answered)
+                       Assert.Equal(2, Server(host, ChildExtraMilk).ModProdContainerList.Length)
+                       Assert.Equal({"Information", "Information"}, ok.Answered)
                    End Using
                End Sub)
     End Sub

@@ -185,6 +185,8 @@ Partial Public Class ModelFoodPackageView
 
     Public Sub SetFocus() Implements IModelFoodPackageView.SetFocus
         txtFocus.Focus()
+        ' Focus leaving the line being edited checks it, as leaving its row does.
+        CanLeaveFood()
     End Sub
 
     Public Sub PrepareToSave() Implements IModelFoodPackageView.PrepareToSave

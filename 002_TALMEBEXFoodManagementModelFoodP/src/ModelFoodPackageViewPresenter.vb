@@ -853,15 +853,13 @@ Public Class ModelFoodPackageViewPresenter
     End Function
 
     Public Function ValidateFoods(ByRef food As cModProdContainer) As Boolean
-        ' Both message builders are emptied here. Validating a row therefore clears the package
-        ' errors that would otherwise block Save.
+        ' Only the row builder is reset. Package errors from the last ValidatePkg stay and are
+        ' merged into the result below, so they keep blocking Save.
         _strErrorMsgFood.Length = 0
-        _strErrorMsgPkg.Length = 0
         _currentFoodRowValid = True
         ' Get a reference to the Error Message service
         Dim errMessageService As IErrorMessageService = WorkItem.Services.Get(Of IErrorMessageService)(True)
         _errorsFood.Clear()
-        _errorsPkg.Clear()
         ' Verify if the Product Container has been selected
         If Not food.PCon_ID = Guid.Empty Then
             ' Container fields must be copied onto the row before validation, because the checks
@@ -884,8 +882,7 @@ Public Class ModelFoodPackageViewPresenter
         Next
         ' Error for valid row
         If _errorsFood.Count = 0 Then
-            ' _errorsPkg was cleared above, so a valid row always sends an empty list and returns
-            ' True. Package errors only come back the next time ValidatePkg runs.
+            ' A valid row sends the package errors alone, if any.
             RaiseEvent SendMessages(Me, New EventArgs(Of ClientList(Of cErrorMessage))(_errorsPkg))
             Return _errorsPkg.Count = 0
         Else
