@@ -220,13 +220,6 @@ Namespace Microsoft.Practices.CompositeUI
             view.BringToFront()
             view.Show()
         End Sub
-
-        ''' <summary>Removes the view and disposes it, so that its presenter leaves the event broker.</summary>
-        Public Sub Close(ByVal smartPart As Object)
-            Dim view As Control = CType(smartPart, Control)
-            _host.Controls.Remove(view)
-            view.Dispose()
-        End Sub
     End Class
 
     ''' <summary>A module's entry point, built in the root work item and loaded by the host.</summary>

@@ -6,7 +6,6 @@ Imports TALMEBEX.ErrorMessageController.Interface.BusinessEntities
 
 Namespace TALMEBEX.ErrorMessageController.Interface.BusinessEntities
     Public Class cErrorMessage
-        Public Property ErrorNumber As Integer
         Public Property PublicErrorDc As String
     End Class
 End Namespace
@@ -22,10 +21,6 @@ Namespace TALMEBEX.ErrorMessageController.Services
         Implements TALMEBEX.ErrorMessageController.Interface.Services.IErrorMessageService
 
         Private ReadOnly _data As XDocument
-
-        Public Sub New()
-            Me.New(Global.Stubs.SeedData.Load())
-        End Sub
 
         Public Sub New(ByVal data As XDocument)
             _data = data

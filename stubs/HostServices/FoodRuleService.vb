@@ -27,10 +27,6 @@ Namespace TALMEBEX.FoodRuleController.Services
 
         Private ReadOnly _data As XDocument
 
-        Public Sub New()
-            Me.New(Global.Stubs.SeedData.Load())
-        End Sub
-
         Public Sub New(ByVal data As XDocument)
             _data = data
         End Sub

@@ -15,10 +15,6 @@ Namespace TALMEBEX.ProfileFallbackController.Services
 
         Private ReadOnly _data As XDocument
 
-        Public Sub New()
-            Me.New(Global.Stubs.SeedData.Load())
-        End Sub
-
         Public Sub New(ByVal data As XDocument)
             _data = data
         End Sub

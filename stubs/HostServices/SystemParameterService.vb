@@ -24,10 +24,6 @@ Namespace TALMEBEX.SystemParameterController.Services
 
         Private ReadOnly _data As XDocument
 
-        Public Sub New()
-            Me.New(Global.Stubs.SeedData.Load())
-        End Sub
-
         ''' <summary>Reads the parameters from the given data, e.g. a seed copy with another delivery method.</summary>
         Public Sub New(ByVal data As XDocument)
             _data = data

@@ -5,7 +5,6 @@ Namespace TALMEBEX.Infrastructure.Control
     ''' <summary>The kind of value a field accepts.</summary>
     Public Enum AcceptedType
         NONE = 0
-        NUMERIC
     End Enum
 
     ''' <summary>A combo box that can be made read-only.</summary>
