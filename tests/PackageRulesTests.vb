@@ -139,6 +139,16 @@ Public Class PackageRulesTests
     End Sub
 
     <Fact>
+    Public Sub SortOrderThatIsNoByteBecomesZero()
+        Dim p = Pkg(Container())
+        For Each entered In {"1.5", "300"}
+            p.DisplaySortOrderNr = "7"
+            p.DisplaySortOrderNr = entered
+            Assert.Equal("0", p.DisplaySortOrderNr)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub EndedPackageMayNotKeepProfilesOrSwitching()
         Dim p = Pkg(Container())
         p.Name = ""

@@ -83,6 +83,10 @@ Public Class VerificationTests
         Dim item = pe.ProfileErrorItems.Single()
         Assert.Equal(31033, item.ErrorNumber)
         Assert.Equal({"Milk", "MILK 1% 1QT", "64.00 oz", "96.00 oz"}, item.Parameters)
+        ' A line whose container is gone is passed over; the lines after it are still counted.
+        breaking.cModProdContainerList.Insert(0, New cModProdContainer(True, breaking.ID, "ALL") With {.PCon_ID = Guid.NewGuid(), .FullItemQt = 1, .StartFINr = 1})
+        Assert.False(VerifyOne(breaking))
+        Assert.Equal(31033, ds.ValidationResults.Single().ProfileErrors.Single().ProfileErrorItems.Single().ErrorNumber)
     End Sub
 
     <Fact>

@@ -1047,7 +1047,7 @@ Public Class cModelDatsetEntity
 				foundEligibleFoodItem = False
 				'it is possible for the model to have deleted product containers
 				If Not allProdContainers.Contains(mpc.ID) Then
-					Exit For
+					Continue For
 				End If
 				Dim containerModel As cProdContainerModel = allProdContainers(mpc.ID)
 				For Each profilePart In foodRulePartProfiles
@@ -1112,18 +1112,18 @@ Public Class cModelDatsetEntity
 
 									Select Case BreastLevel
 										Case "PART"
-											' Extra formula ounces are added only when
-											' UseProfileFallback is off, even if no fallback
-											' profile was found for this participant. The 2/3 and
-											' 1/3 limits get the matching share. Example: 9 extra
-											' ounces add 9, 6 and 3.
-											If modelAllFormula AndAlso Not _useProfileFallback Then
+											' Extra formula ounces are added only when no
+											' fallback profile is used: UseProfileFallback is off,
+											' or no fallback profile was found for this participant.
+											' The 2/3 and 1/3 limits get the matching share.
+											' Example: 9 extra ounces add 9, 6 and 3.
+											If modelAllFormula AndAlso Not usingFallbackProfile Then
 												ruleCounter("MaxUnit") += infantExtraOuncesFormulaPartBF
 												ruleCounter("MaxUnit2") += ((infantExtraOuncesFormulaPartBF * 2) / 3)
 												ruleCounter("MaxUnit1") += (infantExtraOuncesFormulaPartBF / 3)
 											End If
 										Case "NONE"
-											If modelAllFormula AndAlso Not _useProfileFallback Then
+											If modelAllFormula AndAlso Not usingFallbackProfile Then
 												ruleCounter("MaxUnit") += infantExtraOuncesFormulaNoBF
 												ruleCounter("MaxUnit2") += ((infantExtraOuncesFormulaNoBF * 2) / 3)
 												ruleCounter("MaxUnit1") += (infantExtraOuncesFormulaNoBF / 3)

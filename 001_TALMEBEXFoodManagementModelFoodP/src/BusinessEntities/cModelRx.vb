@@ -165,11 +165,11 @@ Namespace BusinessEntities
             End Get
             Set(ByVal value As String)
 
-                ' IsNumeric accepts text Convert.ToByte cannot take. "1.5" throws FormatException,
-                ' and "300" or "-1" throws OverflowException. Text that is not numeric, including
+                ' Text that is not a whole number from 0 to 255, such as "1.5", "300", "-1" or
                 ' Nothing, becomes 0.
-                If IsNumeric(value) Then
-                    Me._DisplaySeqNr = Convert.ToByte(value)
+                Dim seqNr As Byte
+                If Byte.TryParse(value, seqNr) Then
+                    Me._DisplaySeqNr = seqNr
                 Else
                     'not a number set to zero.
                     Me._DisplaySeqNr = 0
