@@ -270,6 +270,26 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
+    Public Sub Job7_VerifyAllTakesTheFallbackProfileWhenItIsOn()
+        ' The formula package goes to the 6-11 months infant, whose fallback is the 0-3 months profile:
+        ' its 810 fl oz pass that profile's 870, not the 6-11 months' 624 and 32 extra.
+        Dim data As XDocument = Stubs.SeedData.Load()
+        data.Root.Element("SystemParameters").Elements().Single(Function(e) e.@Name = "Food.Profile.Fallback").@CharacterValue = "YES"
+        data.Root.Element("Server").Elements("ModelRx").Single(Function(e) e.@Name = "Infant Formula 0-3 Months").Element("ModRXPartProfile").@PPro_ID = "f0000000-0000-0000-0000-000000000003"
+        Ui.Run(Sub()
+                   Using ok As New MessageBoxAnswerer("OK"), host As New Shell.ShellForm(data)
+                       host.Show()
+                       Pump()
+                       Go(host, "nodeModelFoodPackage")
+                       Click(host, "btnVerifyAll")
+                       Dim results As String = Find(Of RichTextBox)(host, "txtResults").Text
+                       Assert.StartsWith("Child Extra Milk", results)
+                       Assert.DoesNotContain("Infant Formula 0-3", results)
+                   End Using
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Job8_PackageLinkOpensThatPackage()
         Ui.Run(Sub()
                    Using host As Shell.ShellForm = Open()

@@ -541,14 +541,17 @@ Public Class ModelFoodPackageViewPresenter
         'Translate WIC Model dataset entity to MPC Model dataset entity
         Dim translators As List(Of IEntityTranslator) = RegisterTranslators()
         ' The translators registered just above must stay in place for both the outgoing
-        ' translation and the reload. They are removed only after GetModels has been translated
-        ' back.
-        _foodManagementService.SaveModels(_translator.Translate(Of Services.FoodManagement.BusinessObjects.ModelDatsetEntity)(_modelDatasetEntity))
+        ' translation and the reload. They are removed after GetModels has been translated
+        ' back, or when either service call fails.
+        Try
+            _foodManagementService.SaveModels(_translator.Translate(Of Services.FoodManagement.BusinessObjects.ModelDatsetEntity)(_modelDatasetEntity))
 
-        'Reread from the database
-        ' after saving the data Translate back from Food to Client Entities
-        _modelDatasetEntity = _translator.Translate(Of cModelDatsetEntity)(_foodManagementService.GetModels())
-        RemoveTranslators(translators)
+            'Reread from the database
+            ' after saving the data Translate back from Food to Client Entities
+            _modelDatasetEntity = _translator.Translate(Of cModelDatsetEntity)(_foodManagementService.GetModels())
+        Finally
+            RemoveTranslators(translators)
+        End Try
 
         'Refresh View Fields by Setting the view data entities
         _cacheConfigService.UpdateFoodRule()
@@ -1008,9 +1011,10 @@ Public Class ModelFoodPackageViewPresenter
 
     Friend Sub VerifyAllFoodPackages()
 
-        ' Only the food rules are assigned here. Data keeps whatever FallbackAges and
-        ' UseProfileFallback it already holds.
+        ' Rules, fallback ages and the fallback flag are assigned as for one package.
         Data.FoodRulesDataset = Me.FoodRulesDataset
+        Data.FallbackAges = Me.FallbackAges
+        Data.UseProfileFallback = Me.UseProfileFallback
         _verificationWasRequested = True
         Dim verified = Data.VerifyAllModelFoodPackages(Me.StateFoodDeliveryType, MaxFILinesToPrint, MaxParticipantFIsPerMonth, FormulaMixedFIs,
                                                          InfantExtraOuncesFormulaNoBF, InfantExtraOuncesFormulaPartBF)
@@ -1265,10 +1269,10 @@ Public Class ModelFoodPackageViewPresenter
             Dim ModRxLocalModifiedDt As DateTime = ModelRx.LocalModifiedDt
             Dim ModRxLocalModifiedDate As String = ModelRx.LocalModifiedDate
             For Each modProdContainer As cModProdContainer In ModelRx.cModProdContainerList
-                ' ModifyDt of each line is compared with the running date. The last line that
-                ' passes sets the displayed date and user, so the package shows the newest change
-                ' across itself and its lines.
-                If (modProdContainer.ModifyDt > ModRxLocalModifiedDt) Then
+                ' The local modified date of each line is compared with the running date. The last
+                ' line that passes sets the displayed date and user, so the package shows the newest
+                ' change across itself and its lines.
+                If (modProdContainer.LocalModifiedDt > ModRxLocalModifiedDt) Then
                     ModRxLocalModifiedDt = modProdContainer.LocalModifiedDt
                     ModRxModUser = modProdContainer.ModifiedUserName
                     ModRxLocalModifiedDate = modProdContainer.LocalModifiedDate

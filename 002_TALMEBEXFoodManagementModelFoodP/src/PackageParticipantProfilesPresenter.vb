@@ -409,11 +409,14 @@ Public Class PackageParticipantProfilesPresenter
             Dim translators As List(Of Infrastructure.Interface.Services.IEntityTranslator) = _
                             Me.RegisterTranslators()
             Dim newModelData As ModelDatsetEntity
-            newModelData = Me._service.SaveModels(Me._translator.Translate(Of ModelDatsetEntity)(Me._entity))
-            ' The returned data replaces _entity and is written back to state below, so other
-            ' views see the saved version rather than the one sent.
-            Me._entity = Me._translator.Translate(Of cModelDatsetEntity)(newModelData)
-            Me.RemoveTranslators(translators)
+            Try
+                newModelData = Me._service.SaveModels(Me._translator.Translate(Of ModelDatsetEntity)(Me._entity))
+                ' The returned data replaces _entity and is written back to state below, so other
+                ' views see the saved version rather than the one sent.
+                Me._entity = Me._translator.Translate(Of cModelDatsetEntity)(newModelData)
+            Finally
+                Me.RemoveTranslators(translators)
+            End Try
 
             ' The food-rule cache is refreshed only after the service call has returned.
             _cache.UpdateFoodRule()

@@ -155,13 +155,16 @@ Public Class VerificationResultsViewPresenter : Inherits Presenter(Of IVerificat
         DisplayStatus("Saving Model Packages...")
 
         ' The translators are registered only around the two translations and are removed
-        ' afterwards.
+        ' afterwards, even when a service call fails.
         Dim translators As List(Of IEntityTranslator) = RegisterTranslators()
-        _foodManagementService.SaveModels(_translator.Translate(Of TALMEBEX.Services.FoodManagement.BusinessObjects.ModelDatsetEntity)(Me._modelDatasetEntity))
-        ' The local entity is replaced by a fresh copy from the service, so references taken
-        ' before the save no longer point at the stored data.
-        Me._modelDatasetEntity = _translator.Translate(Of cModelDatsetEntity)(_foodManagementService.GetModels)
-        RemoveTranslators(translators)
+        Try
+            _foodManagementService.SaveModels(_translator.Translate(Of TALMEBEX.Services.FoodManagement.BusinessObjects.ModelDatsetEntity)(Me._modelDatasetEntity))
+            ' The local entity is replaced by a fresh copy from the service, so references taken
+            ' before the save no longer point at the stored data.
+            Me._modelDatasetEntity = _translator.Translate(Of cModelDatsetEntity)(_foodManagementService.GetModels)
+        Finally
+            RemoveTranslators(translators)
+        End Try
 
 
         ' Forces a refresh of the ModelRx container category combobox.
