@@ -22,8 +22,8 @@ Public Class HostJobTests
         Next
     End Sub
 
-    Private Shared Function Open(Optional ByVal node As String = "nodeModelFoodPackage") As Shell.ShellForm
-        Dim host As New Shell.ShellForm()
+    Private Shared Function Open(Optional ByVal node As String = "nodeModelFoodPackage", Optional ByVal data As XDocument = Nothing) As Shell.ShellForm
+        Dim host As New Shell.ShellForm(If(data, Stubs.SeedData.Load()))
         host.Show()
         Pump()
         Go(host, node)
@@ -277,10 +277,7 @@ Public Class HostJobTests
         data.Root.Element("SystemParameters").Elements().Single(Function(e) e.@Name = "Food.Profile.Fallback").@CharacterValue = "YES"
         data.Root.Element("Server").Elements("ModelRx").Single(Function(e) e.@Name = "Infant Formula 0-3 Months").Element("ModRXPartProfile").@PPro_ID = "f0000000-0000-0000-0000-000000000003"
         Ui.Run(Sub()
-                   Using ok As New MessageBoxAnswerer("OK"), host As New Shell.ShellForm(data)
-                       host.Show()
-                       Pump()
-                       Go(host, "nodeModelFoodPackage")
+                   Using ok As New MessageBoxAnswerer("OK"), host As Shell.ShellForm = Open(data:=data)
                        Click(host, "btnVerifyAll")
                        Dim results As String = Find(Of RichTextBox)(host, "txtResults").Text
                        Assert.StartsWith("Child Extra Milk", results)
