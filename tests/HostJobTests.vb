@@ -4,7 +4,7 @@ Imports TALMEBEX.FoodManagementProxyService
 Imports TALMEBEX.Services.FoodManagement.BusinessObjects
 
 ''' <summary>
-''' The jobs of issue 5 §2, each done as a user does it in the example host (stubs/Shell): nodes are
+''' The module's jobs, each done as a user does it in the example host (stubs/Shell): nodes are
 ''' selected in its tree, the screens' controls are found by name and edited, message boxes are
 ''' answered by clicking their buttons; the tests read what the user sees and, after a save, the server.
 ''' </summary>
@@ -113,7 +113,7 @@ Public Class HostJobTests
 #Region "Jobs"
 
     <Fact>
-    Public Sub Job1_OpenShowsTheCurrentPackagesWithTheFirstOnesLines()
+    Public Sub OpenShowsTheCurrentPackagesWithTheFirstOnesLines()
         Ui.Run(Sub()
                    Using ok As New MessageBoxAnswerer("OK"), host As Shell.ShellForm = Open()
                        Assert.Equal("Child Extra Milk|Child Standard|Infant Formula 0-3 Months", Items(Find(Of ComboBox)(host, "cboPackage")))
@@ -128,7 +128,7 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
-    Public Sub Job2_FilterAndMoveBetweenPackages()
+    Public Sub FilterAndMoveBetweenPackages()
         Ui.Run(Sub()
                    Using host As Shell.ShellForm = Open()
                        Dim packages As ComboBox = Find(Of ComboBox)(host, "cboPackage")
@@ -148,7 +148,7 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
-    Public Sub Job3_NewPackageAndHeaderEditsShowTheirMessages()
+    Public Sub NewPackageAndHeaderEditsShowTheirMessages()
         Ui.Run(Sub()
                    Using host As Shell.ShellForm = Open()
                        Click(host, "btnNew")
@@ -174,7 +174,7 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_FoodLinesAreAddedCheckedDerivedAndRemoved()
+    Public Sub FoodLinesAreAddedCheckedDerivedAndRemoved()
         Ui.Run(Sub()
                    Using ok As New MessageBoxAnswerer("OK"), yes As New MessageBoxAnswerer("Yes"), host As Shell.ShellForm = Open()
                        Pick(host, "cboPackage", "Child Standard")
@@ -212,7 +212,7 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
-    Public Sub Job5_SaveSendsTheEditsThenShowsThemReloaded()
+    Public Sub SaveSendsTheEditsThenShowsThemReloaded()
         Ui.Run(Sub()
                    Using yes As New MessageBoxAnswerer("Yes"), host As Shell.ShellForm = Open()
                        Pick(host, "cboPackage", "Child Standard")
@@ -234,7 +234,7 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
-    Public Sub Job6_VerifyOnePassingThenOneFailingPackage()
+    Public Sub VerifyOnePassingThenOneFailingPackage()
         Ui.Run(Sub()
                    Using ok As New MessageBoxAnswerer("OK"), host As Shell.ShellForm = Open()
                        Pick(host, "cboPackage", "Child Standard")
@@ -255,7 +255,7 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
-    Public Sub Job7_VerifyAllListsOnlyTheFailingPackage()
+    Public Sub VerifyAllListsOnlyTheFailingPackage()
         Ui.Run(Sub()
                    Using ok As New MessageBoxAnswerer("OK"), host As Shell.ShellForm = Open()
                        Click(host, "btnVerifyAll")
@@ -270,7 +270,7 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
-    Public Sub Job7_VerifyAllTakesTheFallbackProfileWhenItIsOn()
+    Public Sub VerifyAllTakesTheFallbackProfileWhenItIsOn()
         ' The formula package goes to the 6-11 months infant, whose fallback is the 0-3 months profile:
         ' its 810 fl oz pass that profile's 870, not the 6-11 months' 624 and 32 extra.
         Dim data As XDocument = Stubs.SeedData.Load()
@@ -287,7 +287,7 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
-    Public Sub Job8_PackageLinkOpensThatPackage()
+    Public Sub PackageLinkOpensThatPackage()
         Ui.Run(Sub()
                    Using host As Shell.ShellForm = Open()
                        Pick(host, "cboPackage", "Infant Formula 0-3 Months")
@@ -301,7 +301,7 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
-    Public Sub Job9_ProfilesAreAddedRemovedAndSaved()
+    Public Sub ProfilesAreAddedRemovedAndSaved()
         Ui.Run(Sub()
                    Using host As Shell.ShellForm = Open("nodePackageParticipantProfiles")
                        Dim profiles As Control = Find(Of Control)(host, "selPackagePartProfiles")
@@ -345,7 +345,7 @@ Public Class HostJobTests
     End Sub
 
     <Fact>
-    Public Sub Job10_LeavingAsksOnlyOutsideTheModule()
+    Public Sub LeavingAsksOnlyOutsideTheModule()
         Ui.Run(Sub()
                    Using host As Shell.ShellForm = Open()
                        Type(host, "txtName", "Child Milk")
