@@ -730,9 +730,9 @@ Public Class ModelFoodPackageViewPresenter
         Dim errorMessage As cErrorMessage = WorkItem.Services.Get(Of IErrorMessageService)().GetErrorMessage(9040)
         ' The message text is used as a format string, with displayValue as its first argument.
         errorMessage.PublicErrorDc = String.Format(errorMessage.PublicErrorDc, displayValue)
-        Dim _result As DialogResult = MessageBox.Show(errorMessage.PublicErrorDc, "Delete Confirmation", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+        Dim result As DialogResult = MessageBox.Show(errorMessage.PublicErrorDc, "Delete Confirmation", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         ' Closing the dialog without choosing Yes counts as No.
-        Return _result.Equals(DialogResult.Yes)
+        Return result.Equals(DialogResult.Yes)
     End Function
 
     ''' <summary>
@@ -765,7 +765,7 @@ Public Class ModelFoodPackageViewPresenter
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     <EventSubscription("Close", Thread:=ThreadOption.UserInterface)> _
-    Public Sub [OnClose](ByVal sender As Object, ByVal e As EventArgs(Of Boolean))
+    Public Sub OnClose(ByVal sender As Object, ByVal e As EventArgs(Of Boolean))
         CloseMyView(e)
     End Sub
 
@@ -956,11 +956,11 @@ Public Class ModelFoodPackageViewPresenter
 
         ' The dialog has only an OK button and is shown as a warning. It lists one container per
         ' line under the message text.
-        Dim _result As DialogResult = MessageBox.Show(warningMessage.ToString, "Inactive or Expired Product Containers",
+        Dim result As DialogResult = MessageBox.Show(warningMessage.ToString, "Inactive or Expired Product Containers",
             MessageBoxButtons.OK, MessageBoxIcon.Exclamation
         )
 
-        Return _result.Equals(DialogResult.OK)
+        Return result.Equals(DialogResult.OK)
     End Function
 
     Friend Function DoErrorsExist() As Boolean
@@ -1039,8 +1039,8 @@ Public Class ModelFoodPackageViewPresenter
     Private Sub GetStateVariables()
         ' A dataset already in state is reused, so unsaved edits survive switching between nodes.
         ' It is sorted by name again in either branch.
-        Dim _modelObjectState = WorkItem.State("ModelDatasetEntity")
-        If _modelObjectState Is Nothing Then
+        Dim modelObjectState = WorkItem.State("ModelDatasetEntity")
+        If modelObjectState Is Nothing Then
             'not in state
             Dim foodModelSDataset As Services.FoodManagement.BusinessObjects.ModelDatsetEntity = _foodManagementService.GetModels()
             Dim translators As List(Of IEntityTranslator) = RegisterTranslators()
@@ -1050,7 +1050,7 @@ Public Class ModelFoodPackageViewPresenter
             'put it in state
             WorkItem.State("ModelDatasetEntity") = _modelDatasetEntity
         Else
-            _modelDatasetEntity = CType(_modelObjectState, cModelDatsetEntity)
+            _modelDatasetEntity = CType(modelObjectState, cModelDatsetEntity)
             _modelDatasetEntity.cModelRxList.SortList("Name", System.ComponentModel.ListSortDirection.Ascending)
         End If
 

@@ -165,13 +165,13 @@ Public Class PackageParticipantProfiles
             ' Only the first entry matching this package and profile is considered. A default
             ' assignment ends the search without removing anything, so default profiles stay
             ' assigned.
-            For Each _mrxPartProfile As cModRxPartProfile In _presenter.SelectedMRx.cModRXPartProfileList
-                If _mrxPartProfile.MRx_ID = DirectCast(cboModelFoodPackage.SelectedValue, Guid) And _mrxPartProfile.PPro_ID = profile.ID Then
-                    If _mrxPartProfile.DefaultModelIn Then
+            For Each mrxPartProfile As cModRxPartProfile In _presenter.SelectedMRx.cModRXPartProfileList
+                If mrxPartProfile.MRx_ID = DirectCast(cboModelFoodPackage.SelectedValue, Guid) And mrxPartProfile.PPro_ID = profile.ID Then
+                    If mrxPartProfile.DefaultModelIn Then
                         Exit For
                     End If
 
-                    _presenter.removeModelRXPartProfiles(_mrxPartProfile)
+                    _presenter.removeModelRXPartProfiles(mrxPartProfile)
                     Exit For
                 End If
             Next

@@ -520,10 +520,10 @@ Public Class PackageParticipantProfilesPresenter
     ''' </summary>
     Private Function RegisterTranslators() As List(Of Infrastructure.Interface.Services.IEntityTranslator)
 
-        Dim session As TALMEBEX.LoginController.Interface.Services.ILoginService = Me.WorkItem.Services.Get(Of TALMEBEX.LoginController.Interface.Services.ILoginService)(True)
-        Dim stfpID As Guid = session.GetStfpID
-        Dim sessionID As Guid = session.GetSessionID
-        Dim usernames As Dictionary(Of Guid, String) = session.GetUserNames
+        Dim loginService As TALMEBEX.LoginController.Interface.Services.ILoginService = Me.WorkItem.Services.Get(Of TALMEBEX.LoginController.Interface.Services.ILoginService)(True)
+        Dim stfpID As Guid = loginService.GetStfpID
+        Dim sessionID As Guid = loginService.GetSessionID
+        Dim usernames As Dictionary(Of Guid, String) = loginService.GetUserNames
         Dim translators As New List(Of Infrastructure.Interface.Services.IEntityTranslator)
         Dim translator As Infrastructure.Interface.Services.IEntityTranslator
         Dim translatorService As Infrastructure.Interface.Services.IEntityTranslatorService = _

@@ -215,9 +215,9 @@ Public Class VerificationResultsViewPresenter : Inherits Presenter(Of IVerificat
                     Case Windows.Forms.DialogResult.Cancel
                         ' Reselecting this screen's node keeps the tree on the verification
                         ' results after a cancelled navigation.
-                        Dim evenArgs As New EventArgs(Of String)()
-                        evenArgs.Data = "nodeVerificationResults"
-                        RaiseEvent SelectTreeNodeByName(Me, evenArgs)
+                        Dim selectName As New EventArgs(Of String)()
+                        selectName.Data = "nodeVerificationResults"
+                        RaiseEvent SelectTreeNodeByName(Me, selectName)
                         SaveCompleted = False
 
 
@@ -363,7 +363,7 @@ Public Class VerificationResultsViewPresenter : Inherits Presenter(Of IVerificat
     ''' keep their existing description.
     ''' </summary>
     Private Sub GetErrorMessagesForCodes(ByRef models As ClientList(Of ModelVerifyResults))
-        Dim err As IErrorMessageService = WorkItem.Services.Get(Of IErrorMessageService)(True)
+        Dim errorMessageService As IErrorMessageService = WorkItem.Services.Get(Of IErrorMessageService)(True)
 
 #Region "get error message for every model error"
 
@@ -371,7 +371,7 @@ Public Class VerificationResultsViewPresenter : Inherits Presenter(Of IVerificat
             For Each modelError As ModelError In model.ModelErrors
                 If modelError.ErrorNumber > 0 Then
                     Dim errorInfo As ErrorMessageController.Interface.BusinessEntities.cErrorMessage
-                    errorInfo = err.GetErrorMessage(modelError.ErrorNumber)
+                    errorInfo = errorMessageService.GetErrorMessage(modelError.ErrorNumber)
                     ' Placeholders are filled from Parameters. For example, "Limit is {0}" with 4
                     ' as the first parameter becomes "Limit is 4". A placeholder with no matching
                     ' parameter makes String.Format throw FormatException.
@@ -385,7 +385,7 @@ Public Class VerificationResultsViewPresenter : Inherits Presenter(Of IVerificat
             For Each profError As ProfileError In model.ProfileErrors
                 If profError.ErrorNumber > 0 Then
                     Dim errorInfo As ErrorMessageController.Interface.BusinessEntities.cErrorMessage
-                    errorInfo = err.GetErrorMessage(profError.ErrorNumber)
+                    errorInfo = errorMessageService.GetErrorMessage(profError.ErrorNumber)
                     ' Profile error descriptions are used without formatting; only their items get
                     ' parameters.
                     profError.Description = errorInfo.PublicErrorDc
@@ -395,7 +395,7 @@ Public Class VerificationResultsViewPresenter : Inherits Presenter(Of IVerificat
                     Select Case profErrorItem.ErrorNumber
                         Case Is > 0
                             Dim itemErrorInfo As ErrorMessageController.Interface.BusinessEntities.cErrorMessage
-                            itemErrorInfo = err.GetErrorMessage(profErrorItem.ErrorNumber)
+                            itemErrorInfo = errorMessageService.GetErrorMessage(profErrorItem.ErrorNumber)
                             itemErrorInfo.PublicErrorDc = String.Format(itemErrorInfo.PublicErrorDc, profErrorItem.Parameters)
                             profErrorItem.Description = itemErrorInfo.PublicErrorDc
                     End Select

@@ -69,8 +69,8 @@ Public Class cModelDatsetEntity
 	''' </summary>
 	Public Sub LoadFoodItemSortedList(ByVal FoodDeliveryType As String)
 		_foodItemSortedList.Clear()
-		For Each pCMDm In cProdContainerModelList
-			_foodItemSortedList.Add(pCMDm.ID, pCMDm)
+		For Each prodContainer In cProdContainerModelList
+			_foodItemSortedList.Add(prodContainer.ID, prodContainer)
 		Next
 	End Sub
 
@@ -371,16 +371,16 @@ Public Class cModelDatsetEntity
 								modelRxCashValueItemCount += 1
 							End If
 							' calculateChecks is False for formula lines when mixing is not
-							' allowed, and for non-formula cash value lines. nonFormulaEligible
+							' allowed, and for non-formula cash value lines. formulaEligible
 							' marks the formula lines kept apart that are not cash value; only
 							' they raise the formula maxima.
 							Dim calculateChecks As Boolean = True
-							Dim nonFormulaEligible As Boolean = False
+							Dim formulaEligible As Boolean = False
 							If itemFormula Then
 								If allowFormulaMixedFIs.Trim().ToLower() <> "yes" Then
 									calculateChecks = False
 									If Not itemCashValue Then
-										nonFormulaEligible = True
+										formulaEligible = True
 									End If
 								End If
 							Else
@@ -474,21 +474,21 @@ Public Class cModelDatsetEntity
 										' Convert.ToInt16 throws for quantities above 32767.
 										modelRxFullItemQtCount = Convert.ToInt16(modProdContainer.FullItemQt)
 									ElseIf modProdContainer.FullItemQt > modelRxFullFormulaItemQtCount Then
-										If nonFormulaEligible Then
+										If formulaEligible Then
 											modelRxFullFormulaItemQtCount = Convert.ToInt16(modProdContainer.FullItemQt)
 										End If
 									End If
 									If modProdContainer.Partial2ItemQt > modelRxPartial2ItemQtCount AndAlso calculateChecks Then
 										modelRxPartial2ItemQtCount = Convert.ToInt16(modProdContainer.Partial2ItemQt)
 									ElseIf modProdContainer.Partial2ItemQt > modelRxPartial2FormulaItemQtCount Then
-										If nonFormulaEligible Then
+										If formulaEligible Then
 											modelRxPartial2FormulaItemQtCount = Convert.ToInt16(modProdContainer.Partial2ItemQt)
 										End If
 									End If
 									If modProdContainer.Partial1ItemQt > modelRxPartial1ItemQtCount AndAlso calculateChecks Then
 										modelRxPartial1ItemQtCount = Convert.ToInt16(modProdContainer.Partial1ItemQt)
 									ElseIf modProdContainer.Partial1ItemQt > modelRxPartial1FormulaItemQtCount Then
-										If nonFormulaEligible Then
+										If formulaEligible Then
 											modelRxPartial1FormulaItemQtCount = Convert.ToInt16(modProdContainer.Partial1ItemQt)
 										End If
 									End If
@@ -509,7 +509,7 @@ Public Class cModelDatsetEntity
 									If modProdContainer.FullItemQt > modelRxFullItemQtCount AndAlso calculateChecks Then
 										modelRxFullItemQtCount = Convert.ToInt16(modProdContainer.FullItemQt)
 									ElseIf modProdContainer.FullItemQt > modelRxFullFormulaItemQtCount Then
-										If nonFormulaEligible Then
+										If formulaEligible Then
 											modelRxFullFormulaItemQtCount = Convert.ToInt16(modProdContainer.FullItemQt)
 										End If
 									End If
@@ -875,41 +875,41 @@ Public Class cModelDatsetEntity
 			' For each FI, more lines than maxFILinesToPrint raise 31041. An empty FI at or below
 			' the highest start FI used raises 31042. Example: lines start on FIs 1 and 3 and none
 			' on 2, so 31042 is raised for FI 2.
-			For fiDay = 1 To maxFIAssigned
-				If fullChecks(fiDay) > maxFILinesToPrint Then
+			For fiNumber = 1 To maxFIAssigned
+				If fullChecks(fiNumber) > maxFILinesToPrint Then
 					Dim e = New ModelError(31041)
-					e.AddParameter(fullChecks(fiDay).ToString())
-					e.AddParameter(fiDay.ToString())
+					e.AddParameter(fullChecks(fiNumber).ToString())
+					e.AddParameter(fiNumber.ToString())
 					e.AddParameter("full")
 					result.ModelErrors.Add(e)
-				ElseIf fullChecks(fiDay) <= 0 AndAlso fiDay <= maxFIChecked Then
+				ElseIf fullChecks(fiNumber) <= 0 AndAlso fiNumber <= maxFIChecked Then
 					Dim e = New ModelError(31042)
-					e.AddParameter(fiDay.ToString())
+					e.AddParameter(fiNumber.ToString())
 					e.AddParameter("full")
 					result.ModelErrors.Add(e)
 				End If
 				If IsEqual(modelRx.AllowProration, "YES") Then
-					If partial2Checks(fiDay) > maxFILinesToPrint Then
+					If partial2Checks(fiNumber) > maxFILinesToPrint Then
 						Dim e = New ModelError(31041)
-						e.AddParameter(partial2Checks(fiDay).ToString())
-						e.AddParameter(fiDay.ToString())
+						e.AddParameter(partial2Checks(fiNumber).ToString())
+						e.AddParameter(fiNumber.ToString())
 						e.AddParameter("2/3")
 						result.ModelErrors.Add(e)
-					ElseIf partial2Checks(fiDay) <= 0 AndAlso fiDay <= maxFIChecked Then
+					ElseIf partial2Checks(fiNumber) <= 0 AndAlso fiNumber <= maxFIChecked Then
 						Dim e = New ModelError(31042)
-						e.AddParameter(fiDay.ToString())
+						e.AddParameter(fiNumber.ToString())
 						e.AddParameter("2/3")
 						result.ModelErrors.Add(e)
 					End If
-					If partial1Checks(fiDay) > maxFILinesToPrint Then
+					If partial1Checks(fiNumber) > maxFILinesToPrint Then
 						Dim e = New ModelError(31041)
-						e.AddParameter(partial1Checks(fiDay).ToString())
-						e.AddParameter(fiDay.ToString())
+						e.AddParameter(partial1Checks(fiNumber).ToString())
+						e.AddParameter(fiNumber.ToString())
 						e.AddParameter("1/3")
 						result.ModelErrors.Add(e)
-					ElseIf partial1Checks(fiDay) <= 0 AndAlso fiDay <= maxFIChecked Then
+					ElseIf partial1Checks(fiNumber) <= 0 AndAlso fiNumber <= maxFIChecked Then
 						Dim e = New ModelError(31042)
-						e.AddParameter(fiDay.ToString())
+						e.AddParameter(fiNumber.ToString())
 						e.AddParameter("1/3")
 						result.ModelErrors.Add(e)
 					End If
@@ -1252,14 +1252,14 @@ Public Class cModelDatsetEntity
 						c_a_Name += " ** C&A **"
 					End If
 
-					Dim starts As String = String.Empty
+					Dim foodNames As String = String.Empty
 					' Hashtable enumeration order is not defined, so the food names may be listed
 					' in any order.
 					For Each fi As String In foods.Values
-						If starts.Length <= 0 Then
-							starts = fi.Trim()
+						If foodNames.Length <= 0 Then
+							foodNames = fi.Trim()
 						Else
-							starts += "; " + fi.Trim()
+							foodNames += "; " + fi.Trim()
 						End If
 					Next
 					Dim maxConst As Decimal = ruleCounter("MaxUnit")
@@ -1269,7 +1269,7 @@ Public Class cModelDatsetEntity
 					profileError.Name = c_a_Name
 
 					profileError.AddParameter(c_a_Name)
-					profileError.AddParameter(starts)
+					profileError.AddParameter(foodNames)
 					' The "###.00#" format shows two or three decimals and drops a leading zero,
 					' so 0.5 shows as ".50".
 					profileError.AddParameter(maxConst.ToString("###.00#") + " " & ruleCounter("UOM"))
@@ -1306,21 +1306,21 @@ Public Class cModelDatsetEntity
 							c_a_Name += " ** C&A **"
 						End If
 
-						Dim starts As String = String.Empty
+						Dim foodNames As String = String.Empty
 						For Each fi As String In foods.Values
-							If starts.Length <= 0 Then
-								starts = fi.Trim()
+							If foodNames.Length <= 0 Then
+								foodNames = fi.Trim()
 							Else
-								starts += "; " + fi.Trim()
+								foodNames += "; " + fi.Trim()
 							End If
 						Next
-						starts += " for 2/3 proration"
+						foodNames += " for 2/3 proration"
 						Dim maxConst As Decimal = ruleCounter("MaxUnit2")
 						Dim actual As Decimal = c_a_Rule
 						profileError.Id = rulePartProfile.FDR_ID
 						profileError.Name = c_a_Name
 						profileError.AddParameter(c_a_Name)
-						profileError.AddParameter(starts)
+						profileError.AddParameter(foodNames)
 						profileError.AddParameter(maxConst.ToString("###.00#") + " " & ruleCounter("UOM"))
 						profileError.AddParameter(actual.ToString("###.00#") + " " & ruleCounter("UOM"))
 						profileErrorItems.Add(profileError)
@@ -1352,21 +1352,21 @@ Public Class cModelDatsetEntity
 							c_a_Name += " ** C&A **"
 						End If
 
-						Dim starts As String = String.Empty
+						Dim foodNames As String = String.Empty
 						For Each fi As String In foods.Values
-							If starts.Length <= 0 Then
-								starts = fi.Trim()
+							If foodNames.Length <= 0 Then
+								foodNames = fi.Trim()
 							Else
-								starts += "; " + fi.Trim()
+								foodNames += "; " + fi.Trim()
 							End If
 						Next
-						starts += " for 1/3 proration"
+						foodNames += " for 1/3 proration"
 						Dim maxConst As Decimal = ruleCounter("MaxUnit1")
 						Dim actual As Decimal = c_a_Rule
 						profileError.Id = rulePartProfile.FDR_ID
 						profileError.Name = c_a_Name
 						profileError.AddParameter(c_a_Name)
-						profileError.AddParameter(starts)
+						profileError.AddParameter(foodNames)
 						profileError.AddParameter(maxConst.ToString("###.00#") + " " & ruleCounter("UOM"))
 						profileError.AddParameter(actual.ToString("###.00#") + " " & ruleCounter("UOM"))
 						profileErrorItems.Add(profileError)
@@ -1505,24 +1505,24 @@ Public Class cModelDatsetEntity
 		Dim bSaveNeeded As Boolean = False
 
 		If Not bSaveNeeded Then
-			For Each [cobj] In _cModelRxList
-				bSaveNeeded = [cobj].CheckIfSaveNeeded
+			For Each entity In _cModelRxList
+				bSaveNeeded = entity.CheckIfSaveNeeded
 				If bSaveNeeded Then Exit For
 			Next
 		End If
 		bSaveNeeded = bSaveNeeded OrElse _cModelRxDeletedList.Count > 0
 
 		If Not bSaveNeeded Then
-			For Each [cobj] In _cProdContainerModelList
-				bSaveNeeded = [cobj].CheckIfSaveNeeded
+			For Each entity In _cProdContainerModelList
+				bSaveNeeded = entity.CheckIfSaveNeeded
 				If bSaveNeeded Then Exit For
 			Next
 		End If
 		bSaveNeeded = bSaveNeeded OrElse _cProdContainerModelDeletedList.Count > 0
 
 		If Not bSaveNeeded Then
-			For Each [cobj] In _cParticipantProfileList
-				bSaveNeeded = [cobj].CheckIfSaveNeeded
+			For Each entity In _cParticipantProfileList
+				bSaveNeeded = entity.CheckIfSaveNeeded
 				If bSaveNeeded Then Exit For
 			Next
 		End If
@@ -1538,10 +1538,10 @@ Public Class cModelDatsetEntity
 		' The index advances only when an item is kept, since RemoveAt shifts later items down.
 		Do While i <= _cModelRxList.Count - 1
 			If _cModelRxList(i).RemoveUnchanged Then
-				Dim [cObj] = _cModelRxList(i)
+				Dim entity = _cModelRxList(i)
 				_cModelRxList.RemoveAt(i)
 				' Removed items are disposed, so callers must not keep references to them.
-				[cObj].Dispose()
+				entity.Dispose()
 			Else
 				i = i + 1
 				bAllUnchanged = False
@@ -1552,9 +1552,9 @@ Public Class cModelDatsetEntity
 		Do While i <= _cModelRxDeletedList.Count - 1
 			' From the deleted lists only new items are dropped; the rest stay for saving.
 			If _cModelRxDeletedList(i).isNew Then
-				Dim [cObj] = _cModelRxDeletedList(i)
+				Dim entity = _cModelRxDeletedList(i)
 				_cModelRxDeletedList.RemoveAt(i)
-				[cObj].Dispose()
+				entity.Dispose()
 			Else
 				i = i + 1
 				bAllUnchanged = False
@@ -1564,9 +1564,9 @@ Public Class cModelDatsetEntity
 		i = 0
 		Do While i <= _cProdContainerModelList.Count - 1
 			If _cProdContainerModelList(i).RemoveUnchanged Then
-				Dim [cObj] = _cProdContainerModelList(i)
+				Dim entity = _cProdContainerModelList(i)
 				_cProdContainerModelList.RemoveAt(i)
-				[cObj].Dispose()
+				entity.Dispose()
 			Else
 				i = i + 1
 				bAllUnchanged = False
@@ -1576,9 +1576,9 @@ Public Class cModelDatsetEntity
 		i = 0
 		Do While i <= _cProdContainerModelDeletedList.Count - 1
 			If _cProdContainerModelDeletedList(i).isNew Then
-				Dim [cObj] = _cProdContainerModelDeletedList(i)
+				Dim entity = _cProdContainerModelDeletedList(i)
 				_cProdContainerModelDeletedList.RemoveAt(i)
-				[cObj].Dispose()
+				entity.Dispose()
 			Else
 				i = i + 1
 				bAllUnchanged = False
@@ -1588,9 +1588,9 @@ Public Class cModelDatsetEntity
 		i = 0
 		Do While i <= _cParticipantProfileList.Count - 1
 			If _cParticipantProfileList(i).RemoveUnchanged Then
-				Dim [cObj] = _cParticipantProfileList(i)
+				Dim entity = _cParticipantProfileList(i)
 				_cParticipantProfileList.RemoveAt(i)
-				[cObj].Dispose()
+				entity.Dispose()
 			Else
 				i = i + 1
 				bAllUnchanged = False
@@ -1600,9 +1600,9 @@ Public Class cModelDatsetEntity
 		i = 0
 		Do While i <= _cParticipantProfileDeletedList.Count - 1
 			If _cParticipantProfileDeletedList(i).isNew Then
-				Dim [cObj] = _cParticipantProfileDeletedList(i)
+				Dim entity = _cParticipantProfileDeletedList(i)
 				_cParticipantProfileDeletedList.RemoveAt(i)
-				[cObj].Dispose()
+				entity.Dispose()
 			Else
 				i = i + 1
 				bAllUnchanged = False

@@ -58,40 +58,40 @@ Namespace BusinessEntities
         ''' </summary>
         Public Overridable Function CloneMe(ByVal stfpID As Guid, ByVal defaultUPCPLUEndDate As DateTimeOffset) As cModelRx
 
-            Dim clonedView As New cModelRx()
+            Dim clonedModelRx As New cModelRx()
             ' The new ID must be set before the child loops below, because each child clone is
-            ' given clonedView.ID as its parent.
-            clonedView.ID = Guid.NewGuid()
-            clonedView.InsertStfpID = stfpID
-            clonedView.InsertDt = Date.UtcNow
-            clonedView.ModifyStfpID = stfpID
-            clonedView.ModifyDt = Date.UtcNow
-            clonedView.Name = Me._Name
-            clonedView.FullChecksNr = Me._FullChecksNr
-            clonedView.Partial2ChecksNr = Me._Partial2ChecksNr
-            clonedView.Partial1ChecksNr = Me._Partial1ChecksNr
-            clonedView.DisplaySeqNr = Me._DisplaySeqNr
-            clonedView.FullFormulaChecksNr = Me._FullFormulaChecksNr
-            clonedView.Partial2FormulaChecksNr = Me._Partial2FormulaChecksNr
-            clonedView.Partial1FormulaChecksNr = Me._Partial1FormulaChecksNr
-            clonedView.EffectiveDt = DateTimeOffset.Now
-            clonedView.EffectiveDtDate = clonedView.EffectiveDt.Date
+            ' given clonedModelRx.ID as its parent.
+            clonedModelRx.ID = Guid.NewGuid()
+            clonedModelRx.InsertStfpID = stfpID
+            clonedModelRx.InsertDt = Date.UtcNow
+            clonedModelRx.ModifyStfpID = stfpID
+            clonedModelRx.ModifyDt = Date.UtcNow
+            clonedModelRx.Name = Me._Name
+            clonedModelRx.FullChecksNr = Me._FullChecksNr
+            clonedModelRx.Partial2ChecksNr = Me._Partial2ChecksNr
+            clonedModelRx.Partial1ChecksNr = Me._Partial1ChecksNr
+            clonedModelRx.DisplaySeqNr = Me._DisplaySeqNr
+            clonedModelRx.FullFormulaChecksNr = Me._FullFormulaChecksNr
+            clonedModelRx.Partial2FormulaChecksNr = Me._Partial2FormulaChecksNr
+            clonedModelRx.Partial1FormulaChecksNr = Me._Partial1FormulaChecksNr
+            clonedModelRx.EffectiveDt = DateTimeOffset.Now
+            clonedModelRx.EffectiveDtDate = clonedModelRx.EffectiveDt.Date
             ' Setting the AsSaved values equal to the fresh dates means EffectiveDtToUse returns
             ' EffectiveDtAsSaved for the clone.
-            clonedView.EffectiveDtAsSaved = clonedView.EffectiveDt
-            clonedView.EndDt = defaultUPCPLUEndDate
-            clonedView.EndDtDate = clonedView.EndDt.Date
-            clonedView.EndDtAsSaved = clonedView.EndDt
+            clonedModelRx.EffectiveDtAsSaved = clonedModelRx.EffectiveDt
+            clonedModelRx.EndDt = defaultUPCPLUEndDate
+            clonedModelRx.EndDtDate = clonedModelRx.EndDt.Date
+            clonedModelRx.EndDtAsSaved = clonedModelRx.EndDt
 
             For Each cModRxPartProfile As cModRxPartProfile In Me._cModRXPartProfileList
-                clonedView.cModRXPartProfileList.Add(cModRxPartProfile.CloneMe(clonedView.ID, stfpID))
+                clonedModelRx.cModRXPartProfileList.Add(cModRxPartProfile.CloneMe(clonedModelRx.ID, stfpID))
             Next
 
             For Each cModProdContainer As cModProdContainer In Me._cModProdContainerList
-                clonedView.cModProdContainerList.Add(cModProdContainer.CloneMe(clonedView.ID, stfpID))
+                clonedModelRx.cModProdContainerList.Add(cModProdContainer.CloneMe(clonedModelRx.ID, stfpID))
             Next
 
-            Return clonedView
+            Return clonedModelRx
 
         End Function
 
@@ -806,8 +806,8 @@ Namespace BusinessEntities
             End If
             isSaveNeeded = isSaveNeeded OrElse _cModRXPartProfileDeletedList.Count > 0
             If isSaveNeeded = False Then
-                For Each mod1ProdCon As cModProdContainer In _cModProdContainerList
-                    isSaveNeeded = mod1ProdCon.CheckIfSaveNeeded()
+                For Each modProdCon As cModProdContainer In _cModProdContainerList
+                    isSaveNeeded = modProdCon.CheckIfSaveNeeded()
                     If isSaveNeeded Then Exit For
                 Next
             End If
@@ -881,36 +881,36 @@ Namespace BusinessEntities
         ''' </summary>
         Public Overridable Function CloneMe() As cModelRx
 
-            Dim clonedView As New cModelRx()
-            clonedView.ID = Me._ID
-            clonedView.Name = Me._Name
-            clonedView.FullChecksNr = Me._FullChecksNr
-            clonedView.Partial2ChecksNr = Me._Partial2ChecksNr
-            clonedView.Partial1ChecksNr = Me._Partial1ChecksNr
-            clonedView.DisplaySeqNr = Me._DisplaySeqNr
-            clonedView.InsertStfpID = Me._InsertStfpID
-            clonedView.InsertDt = Me._InsertDt
-            clonedView.ModifyStfpID = Me._ModifyStfpID
-            clonedView.ModifyDt = Me._ModifyDt
-            clonedView.FullFormulaChecksNr = Me._FullFormulaChecksNr
-            clonedView.Partial2FormulaChecksNr = Me._Partial2FormulaChecksNr
-            clonedView.Partial1FormulaChecksNr = Me._Partial1FormulaChecksNr
-            clonedView.EffectiveDt = Me._EffectiveDt
-            clonedView.EffectiveDtAsSaved = Me._EffectiveDtAsSaved
-            clonedView.EffectiveDtDate = Me._EffectiveDtDate
-            clonedView.EndDt = Me._EndDt
-            clonedView.EndDtAsSaved = Me._EndDtAsSaved
-            clonedView.EndDtDate = Me._EndDtDate
+            Dim clonedModelRx As New cModelRx()
+            clonedModelRx.ID = Me._ID
+            clonedModelRx.Name = Me._Name
+            clonedModelRx.FullChecksNr = Me._FullChecksNr
+            clonedModelRx.Partial2ChecksNr = Me._Partial2ChecksNr
+            clonedModelRx.Partial1ChecksNr = Me._Partial1ChecksNr
+            clonedModelRx.DisplaySeqNr = Me._DisplaySeqNr
+            clonedModelRx.InsertStfpID = Me._InsertStfpID
+            clonedModelRx.InsertDt = Me._InsertDt
+            clonedModelRx.ModifyStfpID = Me._ModifyStfpID
+            clonedModelRx.ModifyDt = Me._ModifyDt
+            clonedModelRx.FullFormulaChecksNr = Me._FullFormulaChecksNr
+            clonedModelRx.Partial2FormulaChecksNr = Me._Partial2FormulaChecksNr
+            clonedModelRx.Partial1FormulaChecksNr = Me._Partial1FormulaChecksNr
+            clonedModelRx.EffectiveDt = Me._EffectiveDt
+            clonedModelRx.EffectiveDtAsSaved = Me._EffectiveDtAsSaved
+            clonedModelRx.EffectiveDtDate = Me._EffectiveDtDate
+            clonedModelRx.EndDt = Me._EndDt
+            clonedModelRx.EndDtAsSaved = Me._EndDtAsSaved
+            clonedModelRx.EndDtDate = Me._EndDtDate
 
             For Each cModRxPartProfile As cModRxPartProfile In Me._cModRXPartProfileList
-                clonedView.cModRXPartProfileList.Add(cModRxPartProfile.CloneMe())
+                clonedModelRx.cModRXPartProfileList.Add(cModRxPartProfile.CloneMe())
             Next
 
             For Each cModProdContainer As cModProdContainer In Me._cModProdContainerList
-                clonedView.cModProdContainerList.Add(cModProdContainer.CloneMe())
+                clonedModelRx.cModProdContainerList.Add(cModProdContainer.CloneMe())
             Next
 
-            Return clonedView
+            Return clonedModelRx
 
         End Function
 
