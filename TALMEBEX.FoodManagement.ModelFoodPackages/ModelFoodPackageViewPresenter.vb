@@ -393,9 +393,8 @@ Public Class ModelFoodPackageViewPresenter
     Public ReadOnly Property FoodRulesDataset() As cFoodRulesDatasetEntity
         Get
             ' Get the Food rules of the active rule set
-            Dim foodRulesDS As New Services.FoodManagement.BusinessObjects.FoodRulesDatasetEntity()
             ' Each read calls the service and translates the rules again. Nothing is cached here.
-            foodRulesDS = _foodManagementService.GetFoodRules()
+            Dim foodRulesDS As Services.FoodManagement.BusinessObjects.FoodRulesDatasetEntity = _foodManagementService.GetFoodRules()
 
             'Translate
             Dim translators As List(Of IEntityTranslator) = RegisterTranslators()
@@ -1075,9 +1074,8 @@ Public Class ModelFoodPackageViewPresenter
     End Sub
 
     Private Sub WriteStateVariables()
-        Dim currPos As Integer = _recPosModelRx
         Dim indexList As New List(Of Integer)
-        indexList.Add(currPos)
+        indexList.Add(_recPosModelRx)
         ' Only the current position is kept, stored as a one-element list to match what
         ' GetStateVariables reads.
         WorkItem.State("NavigatorPositions") = indexList

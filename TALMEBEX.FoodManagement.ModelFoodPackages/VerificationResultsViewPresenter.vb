@@ -349,10 +349,9 @@ Public Class VerificationResultsViewPresenter : Inherits Presenter(Of IVerificat
 
     Private Sub WriteStateVariables()
 
-        Dim retModelRx As Integer = Me._recPosModelRx
         Dim navigatorPositions As New List(Of Integer)
         ' A single-entry list, matching the first-position read in GetStateVariables.
-        navigatorPositions.Add(retModelRx)
+        navigatorPositions.Add(Me._recPosModelRx)
         WorkItem.State.Item("NavigatorPositions") = navigatorPositions
 
     End Sub

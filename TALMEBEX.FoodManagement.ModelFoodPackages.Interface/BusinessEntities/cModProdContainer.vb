@@ -209,7 +209,7 @@ Partial Public Class cModProdContainer
         End If
         ' AllowProration must not be Nothing here, because ToLower would throw. The comparison
         ' ignores case.
-        If AllowProration.ToLower = "YES".ToLower Then
+        If AllowProration.ToLower = "yes" Then
             ' With proration, only one of the three quantities has to be positive. The minimum and
             ' multiple rules below skip any quantity of zero.
             If _FullItemQt <= 0 And _Partial2ItemQt <= 0 And _Partial1ItemQt <= 0 Then
@@ -403,7 +403,7 @@ Partial Public Class cModProdContainer
         ' month. SetupProration does not enforce this, so both partials have to be set equal to
         ' the full quantity.
         If _CashValueVoucher Then
-            If AllowProration.ToLower = "YES".ToLower Then
+            If AllowProration.ToLower = "yes" Then
                 If Not _FullItemQt = _Partial2ItemQt Then
                     Dim fieldList As New List(Of String)
                     fieldList.Add("For CVV, 2/3 Qty")

@@ -13,7 +13,7 @@ Namespace BusinessEntities
     Public Class cModRxPartProfile
         Inherits cWICBusinessObject
 
-        Private _displayName As Object
+        Private _displayName As String
         Private _ID As System.Guid
         Private _MRx_ID As System.Guid
         Private _PPro_ID As System.Guid

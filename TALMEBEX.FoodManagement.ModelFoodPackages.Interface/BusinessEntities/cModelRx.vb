@@ -366,7 +366,7 @@ Namespace BusinessEntities
                                 entityNames.Add("a Non-Cash Value Voucher Food Item")
                                 results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                             End If
-                            If Me.AllowProration.ToLower = "YES".ToLower Then
+                            If Me.AllowProration.ToLower = "yes" Then
                                 If Me._Partial2ChecksNr Is Nothing OrElse Me._Partial2ChecksNr.Value <= 0 Then
                                     Dim entityNames As List(Of String) = New List(Of String)
                                     entityNames.Add("2/3 Package FIs")
@@ -399,7 +399,7 @@ Namespace BusinessEntities
                                 entityNames.Add("a Non-Cash Value Voucher Non-Formula Food Item")
                                 results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                             End If
-                            If Me.AllowProration.ToLower = "YES".ToLower Then
+                            If Me.AllowProration.ToLower = "yes" Then
                                 If Me._Partial2ChecksNr Is Nothing OrElse Me._Partial2ChecksNr.Value <= 0 Then
                                     Dim entityNames As List(Of String) = New List(Of String)
                                     entityNames.Add("Non-Formula 2/3 Package FIs")
@@ -427,7 +427,7 @@ Namespace BusinessEntities
                                 results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                             End If
 
-                            If Me.AllowProration.ToLower = "YES".ToLower Then
+                            If Me.AllowProration.ToLower = "yes" Then
 
 
                                 If Me._Partial2FormulaChecksNr Is Nothing OrElse Me._Partial2FormulaChecksNr.Value <= 0 Then

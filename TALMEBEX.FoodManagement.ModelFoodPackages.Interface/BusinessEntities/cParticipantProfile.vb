@@ -57,14 +57,13 @@ Namespace BusinessEntities
         ''' </summary>
         Private Function ProfileConcatenationProcess() As String
 
-            Dim checkValue As Boolean = True
             Dim newValue As String = _partTypeCodeDescription
 
-            If checkValue = _SpecialDietIn Then
+            If _SpecialDietIn Then
                 newValue = newValue & " - Special Diet"
             End If
 
-            If checkValue = _MultiplesIn Then
+            If _MultiplesIn Then
                 newValue = newValue & " - Multiples"
             End If
 
@@ -80,14 +79,13 @@ Namespace BusinessEntities
 
         Private Function GetProfileName() As String
 
-            Dim checkValue As Boolean = True
             Dim newValue As String = _partTypeCodeDescription
 
-            If checkValue = _SpecialDietIn Then
+            If _SpecialDietIn Then
                 newValue = newValue & " - Special Diet"
             End If
 
-            If checkValue = (_MinAgeMoNr.HasValue And _MaxAgeMoNr.HasValue) Then
+            If _MinAgeMoNr.HasValue And _MaxAgeMoNr.HasValue Then
                 newValue = newValue & " - " & _MinAgeMoNr.ToString & " to " & _MaxAgeMoNr.ToString & " months"
             End If
 
