@@ -364,19 +364,19 @@ Public Class PackageParticipantProfilesPresenter
     ''' <param name="sPartTypeCode">Participant type code</param>
     Public ReadOnly Property PartTypeDesc(ByVal sPartTypeCode As String) As String
         Get
-            Return _codeService.GetCodeDescription(99, sPartTypeCode)
+            Return _codeService.GetCodeDescription(CodeController.Interface.BusinessEntities.cCodeCategory.ParticipantTypeCd, sPartTypeCode)
         End Get
     End Property
 
     Public ReadOnly Property InfantBFLevelDesc(ByVal sBFLevelCode As String) As String
         Get
-            Return _codeService.GetCodeDescription(164, sBFLevelCode)
+            Return _codeService.GetCodeDescription(CodeController.Interface.BusinessEntities.cCodeCategory.InfantBFLevelCd, sBFLevelCode)
         End Get
     End Property
 
     Public ReadOnly Property MotherBFLevelDesc(ByVal sBFLevelCode As String) As String
         Get
-            Return _codeService.GetCodeDescription(165, sBFLevelCode)
+            Return _codeService.GetCodeDescription(CodeController.Interface.BusinessEntities.cCodeCategory.MothersBFLevelCd, sBFLevelCode)
         End Get
     End Property
 

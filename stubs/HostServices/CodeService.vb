@@ -5,7 +5,7 @@ Imports TALMEBEX.CodeController.Interface.BusinessEntities
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 
 Namespace TALMEBEX.CodeController.Interface.BusinessEntities
-    ''' <summary>The code tables. The numbers of the last three are the ones the module passes as literals.</summary>
+    ''' <summary>The code tables.</summary>
     Public Enum cCodeCategory
         OddEvenMonthIn = 1
         ParticipantTypeCd = 99
