@@ -4,16 +4,16 @@ Imports Microsoft.Practices.EnterpriseLibrary.Validation
 Imports Microsoft.Practices.EnterpriseLibrary.Validation.Validators
 
 Namespace BusinessEntities
+''' <summary>
+''' Holds one food item of a model package with its full-month quantity and two partial-month
+''' quantities. It also carries the rounding, minimum, multiple and start-period rules used to
+''' derive and validate those quantities.
+''' </summary>
 <Serializable()>
 <HasSelfValidation>
 Partial Public Class cModProdContainer
     Inherits cWICBusinessObject
 
-    ''' <summary>
-    ''' Holds one food item of a model package with its full-month quantity and two partial-month
-    ''' quantities. It also carries the rounding, minimum, multiple and start-period rules used to
-    ''' derive and validate those quantities.
-    ''' </summary>
     Const MONTHS_DEFAULT_ALL As String = "all"
 
     Public Overridable Property OPCon_ID As System.Guid?

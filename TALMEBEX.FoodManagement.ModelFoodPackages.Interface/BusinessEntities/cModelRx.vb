@@ -291,13 +291,13 @@ Namespace BusinessEntities
             If Me.EffectiveDtDate = Nothing OrElse String.IsNullOrEmpty(Me.EffectiveDtDate.ToString) Then
                 Dim entityNames As List(Of String) = New List(Of String)
                 entityNames.Add("Effective Date")
-                results.AddResult(New WicValidationResult(entityNames, "9001", Me, "Effective Date", Nothing, Nothing))
+                results.AddResult(New WICValidationResult(entityNames, "9001", Me, "Effective Date", Nothing, Nothing))
             End If
 
             If Me.EndDtDate = Nothing OrElse String.IsNullOrEmpty(Me.EndDtDate.ToString) Then
                 Dim entityNames As List(Of String) = New List(Of String)
                 entityNames.Add("End Date")
-                results.AddResult(New WicValidationResult(entityNames, "9001", Me, "End Date", Nothing, Nothing))
+                results.AddResult(New WICValidationResult(entityNames, "9001", Me, "End Date", Nothing, Nothing))
             End If
 
             'validate the end date > effective date
@@ -307,7 +307,7 @@ Namespace BusinessEntities
                 Dim entityNames As List(Of String) = New List(Of String)
                 entityNames.Add("The End Date")
                 entityNames.Add("the Effective Date")
-                results.AddResult(New WicValidationResult(entityNames, "9021", Me, "End Date", Nothing, Nothing))
+                results.AddResult(New WICValidationResult(entityNames, "9021", Me, "End Date", Nothing, Nothing))
             End If
             'inactive packages only
             If Me.Status = "D" Then
@@ -316,13 +316,13 @@ Namespace BusinessEntities
                 ' The remaining checks apply only to active packages.
                 If Me.cModRXPartProfileList.Count > 0 Then
                     Dim entityNames As List(Of String) = New List(Of String)
-                    results.AddResult(New WicValidationResult(entityNames, "31013", Me, "Food Package", Nothing, Nothing))
+                    results.AddResult(New WICValidationResult(entityNames, "31013", Me, "Food Package", Nothing, Nothing))
 
                 End If
 
                 If Me.UsedForPackageSwitching = True Then
                     Dim entityNames As List(Of String) = New List(Of String)
-                    results.AddResult(New WicValidationResult(entityNames, "31014", Me, "Food Package", Nothing, Nothing))
+                    results.AddResult(New WICValidationResult(entityNames, "31014", Me, "Food Package", Nothing, Nothing))
                     Exit Sub
                 End If
 
@@ -331,19 +331,19 @@ Namespace BusinessEntities
                 If String.IsNullOrEmpty(Me._Name) OrElse String.IsNullOrEmpty(Me._Name.Trim) Then
                     Dim entityNames As List(Of String) = New List(Of String)
                     entityNames.Add("Name")
-                    results.AddResult(New WicValidationResult(entityNames, "9001", Me, "Name", Nothing, Nothing))
+                    results.AddResult(New WICValidationResult(entityNames, "9001", Me, "Name", Nothing, Nothing))
                 End If
 
                 If _sortOrderAssigned = False Then
                     Dim entityNames As List(Of String) = New List(Of String)
                     entityNames.Add("Sort Order")
-                    results.AddResult(New WicValidationResult(entityNames, "9001", Me, "Subcategory Number", Nothing, Nothing))
+                    results.AddResult(New WICValidationResult(entityNames, "9001", Me, "Subcategory Number", Nothing, Nothing))
                 End If
 
                 ' An active package needs at least one container (30011).
                 If Me._cModProdContainerList.Count <= 0 Then
                     Dim entityNames As List(Of String) = New List(Of String)
-                    results.AddResult(New WicValidationResult(entityNames, "30011", Me, "Food Package", Nothing, Nothing))
+                    results.AddResult(New WICValidationResult(entityNames, "30011", Me, "Food Package", Nothing, Nothing))
                 End If
 
                 ' A delivery type of Nothing does not equal "EBT", so it takes the non-EBT path.
@@ -364,21 +364,21 @@ Namespace BusinessEntities
                                 Dim entityNames As List(Of String) = New List(Of String)
                                 entityNames.Add("Full Package FIs")
                                 entityNames.Add("a Non-Cash Value Voucher Food Item")
-                                results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
+                                results.AddResult(New WICValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                             End If
                             If Me.AllowProration.ToLower = "yes" Then
                                 If Me._Partial2ChecksNr Is Nothing OrElse Me._Partial2ChecksNr.Value <= 0 Then
                                     Dim entityNames As List(Of String) = New List(Of String)
                                     entityNames.Add("2/3 Package FIs")
                                     entityNames.Add("a Non-Cash Value Voucher Food Item")
-                                    results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
+                                    results.AddResult(New WICValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                                 End If
 
                                 If Me._Partial1ChecksNr Is Nothing OrElse Me._Partial1ChecksNr.Value <= 0 Then
                                     Dim entityNames As List(Of String) = New List(Of String)
                                     entityNames.Add("1/3 Package FIs")
                                     entityNames.Add("a Non-Cash Value Voucher Food Item")
-                                    results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
+                                    results.AddResult(New WICValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                                 End If
                             End If
 
@@ -397,21 +397,21 @@ Namespace BusinessEntities
                                 Dim entityNames As List(Of String) = New List(Of String)
                                 entityNames.Add("Non-Formula Full Package FIs")
                                 entityNames.Add("a Non-Cash Value Voucher Non-Formula Food Item")
-                                results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
+                                results.AddResult(New WICValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                             End If
                             If Me.AllowProration.ToLower = "yes" Then
                                 If Me._Partial2ChecksNr Is Nothing OrElse Me._Partial2ChecksNr.Value <= 0 Then
                                     Dim entityNames As List(Of String) = New List(Of String)
                                     entityNames.Add("Non-Formula 2/3 Package FIs")
                                     entityNames.Add("a Non-Cash Value Voucher Non-Formula Food Item")
-                                    results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
+                                    results.AddResult(New WICValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                                 End If
 
                                 If Me._Partial1ChecksNr Is Nothing OrElse Me._Partial1ChecksNr.Value <= 0 Then
                                     Dim entityNames As List(Of String) = New List(Of String)
                                     entityNames.Add("Non-Formula 1/3 Package FIs")
                                     entityNames.Add("a Non-Cash Value Voucher Non-Formula Food Item")
-                                    results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
+                                    results.AddResult(New WICValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                                 End If
                             End If
 
@@ -424,7 +424,7 @@ Namespace BusinessEntities
                                 Dim entityNames As List(Of String) = New List(Of String)
                                 entityNames.Add("Formula Full Package FIs")
                                 entityNames.Add("a Formula Food Item")
-                                results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
+                                results.AddResult(New WICValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                             End If
 
                             If Me.AllowProration.ToLower = "yes" Then
@@ -434,7 +434,7 @@ Namespace BusinessEntities
                                     Dim entityNames As List(Of String) = New List(Of String)
                                     entityNames.Add("Formula 2/3 Package FIs")
                                     entityNames.Add("a Formula Food Item")
-                                    results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
+                                    results.AddResult(New WICValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                                 End If
 
 
@@ -442,7 +442,7 @@ Namespace BusinessEntities
                                     Dim entityNames As List(Of String) = New List(Of String)
                                     entityNames.Add("Formula 1/3 Package FIs")
                                     entityNames.Add("a Formula Food Item")
-                                    results.AddResult(New WicValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
+                                    results.AddResult(New WICValidationResult(entityNames, "9003", Me, "Food Package", Nothing, Nothing))
                                 End If
 
 
@@ -491,7 +491,7 @@ Namespace BusinessEntities
                                         Dim entityNames As List(Of String) = New List(Of String)
                                         entityNames.Add("no data")
 
-                                        results.AddResult(New WicValidationResult(entityNames, "31040", Me, "Food Package", Nothing, Nothing))
+                                        results.AddResult(New WICValidationResult(entityNames, "31040", Me, "Food Package", Nothing, Nothing))
                                         ' Only the first offending container is reported.
                                         Exit Sub
                                     End If
