@@ -111,32 +111,32 @@ Public Class ModuleController
     Private Sub RegisterEntityTranslators()
 
 
-        Dim ls As ILoginService = WorkItem.Services.Get(Of ILoginService)(True)
+        Dim loginService As ILoginService = WorkItem.Services.Get(Of ILoginService)(True)
 
-        Dim stfpGuid As Guid = ls.GetStfpID
-        Dim sessGuid As Guid = ls.GetSessionID
-        Dim usNames As Dictionary(Of Guid, String) = ls.GetUserNames
+        Dim stfpID As Guid = loginService.GetStfpID
+        Dim sessionID As Guid = loginService.GetSessionID
+        Dim userNames As Dictionary(Of Guid, String) = loginService.GetUserNames
 
-        Dim ts As IEntityTranslatorService = WorkItem.Services.Get(Of IEntityTranslatorService)(True)
+        Dim translatorService As IEntityTranslatorService = WorkItem.Services.Get(Of IEntityTranslatorService)(True)
 
         ' Dataset translators take only the session ID. All the others take the staff ID and the
         ' user-name map.
-        ts.RegisterEntityTranslator(New EntityTranslators.ModelDatsetTranslator(sessGuid))
-        ts.RegisterEntityTranslator(New EntityTranslators.ModelRxTranslator(stfpGuid, usNames))
-        ts.RegisterEntityTranslator(New EntityTranslators.ModProdContainerTranslator(stfpGuid, usNames))
-        ts.RegisterEntityTranslator(New EntityTranslators.ModRXPartProfileTranslator(stfpGuid, usNames))
-        ts.RegisterEntityTranslator(New EntityTranslators.ParticipantProfileTranslator(stfpGuid, usNames))
-        ts.RegisterEntityTranslator(New EntityTranslators.ProdContainerModelTranslator(stfpGuid, usNames))
-        ts.RegisterEntityTranslator(New EntityTranslators.FIRebateRateModelTranslator(stfpGuid, usNames))
-        ts.RegisterEntityTranslator(New EntityTranslators.DetailProductModelTranslator(stfpGuid, usNames))
-        ts.RegisterEntityTranslator(New EntityTranslators.UPCRebateRateModelTranslator(stfpGuid, usNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.ModelDatsetTranslator(sessionID))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.ModelRxTranslator(stfpID, userNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.ModProdContainerTranslator(stfpID, userNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.ModRXPartProfileTranslator(stfpID, userNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.ParticipantProfileTranslator(stfpID, userNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.ProdContainerModelTranslator(stfpID, userNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.FIRebateRateModelTranslator(stfpID, userNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.DetailProductModelTranslator(stfpID, userNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.UPCRebateRateModelTranslator(stfpID, userNames))
 
-        ts.RegisterEntityTranslator(New EntityTranslators.FoodRulePartProfileTranslator(stfpGuid, usNames))
-        ts.RegisterEntityTranslator(New EntityTranslators.FoodRuleProdTranslator(stfpGuid, usNames))
-        ts.RegisterEntityTranslator(New EntityTranslators.FoodRulesDatasetTranslator(sessGuid))
-        ts.RegisterEntityTranslator(New EntityTranslators.FoodRuleTranslator(stfpGuid, usNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.FoodRulePartProfileTranslator(stfpID, userNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.FoodRuleProdTranslator(stfpID, userNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.FoodRulesDatasetTranslator(sessionID))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.FoodRuleTranslator(stfpID, userNames))
 
-        ts.RegisterEntityTranslator(New EntityTranslators.ProductCategoryTranslator(stfpGuid, usNames))
+        translatorService.RegisterEntityTranslator(New EntityTranslators.ProductCategoryTranslator(stfpID, userNames))
 
     End Sub
 

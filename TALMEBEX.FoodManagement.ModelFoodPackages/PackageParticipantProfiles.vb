@@ -13,7 +13,7 @@ Public Class PackageParticipantProfiles
 
 #End Region
 
-#Region "Iscolator Member Variables"
+#Region "Presenter"
     Private _presenter As PackageParticipantProfilesPresenter = Nothing
 
     <Microsoft.Practices.ObjectBuilder.CreateNew()> _
@@ -171,7 +171,7 @@ Public Class PackageParticipantProfiles
                         Exit For
                     End If
 
-                    _presenter.removeModelRXPartProfiles(mrxPartProfile)
+                    _presenter.RemoveModelRXPartProfiles(mrxPartProfile)
                     Exit For
                 End If
             Next

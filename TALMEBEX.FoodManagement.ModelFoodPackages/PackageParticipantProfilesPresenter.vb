@@ -270,7 +270,7 @@ Public Class PackageParticipantProfilesPresenter
     ''' Remove model rx prts profilers from package, used in case of remove button from selected items
     ''' </summary>
     ''' <param name="modRXPP">Model Rx participant profile</param>
-    Public Sub removeModelRXPartProfiles(ByVal modRXPP As cModRxPartProfile)
+    Public Sub RemoveModelRXPartProfiles(ByVal modRXPP As cModRxPartProfile)
         ' Only entries that already existed are put on the deleted list so the removal reaches the
         ' save. Entries added since the last load are simply dropped.
         Me.SelectedMRx.cModRXPartProfileList.Remove(modRXPP)

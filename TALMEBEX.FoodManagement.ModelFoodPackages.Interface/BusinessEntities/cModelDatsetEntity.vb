@@ -950,7 +950,7 @@ Public Class cModelDatsetEntity
 	Private Function RepeatedFood(ByVal theContainer As cProdContainerModel, ByVal theFood As cModProdContainer, ByVal theFoods As ClientList(Of cModProdContainer), ByRef usingCombineandAverage As Boolean) As Boolean
 		Dim IsRepeated As Boolean = False
 		Dim ComboAverage = theContainer.CombineAverageIn
-		Dim OddEitherProhibited As Boolean = False
+		Dim OddEvenPairAllowed As Boolean = False
 		For Each otherFood In theFoods
 			If Not otherFood.Equals(theFood) AndAlso theFood.PCon_ID = otherFood.PCon_ID Then
 				Select Case True
@@ -964,13 +964,13 @@ Public Class cModelDatsetEntity
 					Case theFood.OddEvenCd.Trim().ToUpper() = otherFood.OddEvenCd.Trim().ToUpper()
 						IsRepeated = True
 					Case Else
-						OddEitherProhibited = True
+						OddEvenPairAllowed = True
 				End Select
 			End If
 		Next
 		' The ByRef flag is only ever set, never cleared, so it stays True for the rest of the
 		' model once any allowed odd/even pair is found.
-		If Not IsRepeated AndAlso OddEitherProhibited Then
+		If Not IsRepeated AndAlso OddEvenPairAllowed Then
 			usingCombineandAverage = True
 		End If
 		Return IsRepeated
@@ -1214,7 +1214,7 @@ Public Class cModelDatsetEntity
 				Dim c_a_RuleHit As Boolean = False
 				Dim c_a_RuleViolated As Boolean = False
 
-				Dim c_a_Rule As Decimal = 0
+				Dim c_a_Actual As Decimal = 0
 
 				' Combine-and-average applies when the odd and even totals are both positive and
 				' differ in any one tier. That single hit switches all three tiers to averaging.
@@ -1228,7 +1228,7 @@ Public Class cModelDatsetEntity
 					' which passes, while the plain test on the larger total of 40 would fail.
 					If ruleCounter("MaxUnit") < (roundEvenActual + roundOddActual) / 2 Then
 						c_a_RuleViolated = True
-						c_a_Rule = (roundEvenActual + roundOddActual) / 2
+						c_a_Actual = (roundEvenActual + roundOddActual) / 2
 					End If
 				Else
 					' Otherwise neither the odd nor the even total may exceed the limit, and the
@@ -1237,9 +1237,9 @@ Public Class cModelDatsetEntity
 						c_a_RuleViolated = True
 
 						If roundOddActual > roundEvenActual Then
-							c_a_Rule = roundOddActual
+							c_a_Actual = roundOddActual
 						Else
-							c_a_Rule = roundEvenActual
+							c_a_Actual = roundEvenActual
 						End If
 					End If
 				End If
@@ -1263,7 +1263,7 @@ Public Class cModelDatsetEntity
 						End If
 					Next
 					Dim maxConst As Decimal = ruleCounter("MaxUnit")
-					Dim actual As Decimal = c_a_Rule
+					Dim actual As Decimal = c_a_Actual
 
 					profileError.Id = rulePartProfile.FDR_ID
 					profileError.Name = c_a_Name
@@ -1280,20 +1280,20 @@ Public Class cModelDatsetEntity
 				' tiers.
 				If IsEqual(modelRx.AllowProration, "YES") Then
 					c_a_RuleViolated = False
-					c_a_Rule = 0
+					c_a_Actual = 0
 					If c_a_RuleHit Then
 						If ruleCounter("MaxUnit2") < (roundEvenActual2 + roundOddActual2) / 2 Then
 							c_a_RuleViolated = True
-							c_a_Rule = (roundEvenActual2 + roundOddActual2) / 2
+							c_a_Actual = (roundEvenActual2 + roundOddActual2) / 2
 						End If
 					Else
 						If ruleCounter("MaxUnit2") < roundEvenActual2 Or ruleCounter("MaxUnit2") < roundOddActual2 Then
 							c_a_RuleViolated = True
 
 							If roundOddActual2 > roundEvenActual2 Then
-								c_a_Rule = roundOddActual2
+								c_a_Actual = roundOddActual2
 							Else
-								c_a_Rule = roundEvenActual2
+								c_a_Actual = roundEvenActual2
 							End If
 						End If
 					End If
@@ -1316,7 +1316,7 @@ Public Class cModelDatsetEntity
 						Next
 						foodNames += " for 2/3 proration"
 						Dim maxConst As Decimal = ruleCounter("MaxUnit2")
-						Dim actual As Decimal = c_a_Rule
+						Dim actual As Decimal = c_a_Actual
 						profileError.Id = rulePartProfile.FDR_ID
 						profileError.Name = c_a_Name
 						profileError.AddParameter(c_a_Name)
@@ -1327,20 +1327,20 @@ Public Class cModelDatsetEntity
 					End If
 
 					c_a_RuleViolated = False
-					c_a_Rule = 0
+					c_a_Actual = 0
 					If c_a_RuleHit Then
 						If ruleCounter("MaxUnit1") < (roundEvenActual1 + roundOddActual1) / 2 Then
 							c_a_RuleViolated = True
-							c_a_Rule = (roundEvenActual1 + roundOddActual1) / 2
+							c_a_Actual = (roundEvenActual1 + roundOddActual1) / 2
 						End If
 					Else
 						If ruleCounter("MaxUnit1") < roundEvenActual1 Or ruleCounter("MaxUnit1") < roundOddActual1 Then
 							c_a_RuleViolated = True
 
 							If roundOddActual1 > roundEvenActual1 Then
-								c_a_Rule = roundOddActual1
+								c_a_Actual = roundOddActual1
 							Else
-								c_a_Rule = roundEvenActual1
+								c_a_Actual = roundEvenActual1
 							End If
 						End If
 					End If
@@ -1362,7 +1362,7 @@ Public Class cModelDatsetEntity
 						Next
 						foodNames += " for 1/3 proration"
 						Dim maxConst As Decimal = ruleCounter("MaxUnit1")
-						Dim actual As Decimal = c_a_Rule
+						Dim actual As Decimal = c_a_Actual
 						profileError.Id = rulePartProfile.FDR_ID
 						profileError.Name = c_a_Name
 						profileError.AddParameter(c_a_Name)
